@@ -136,7 +136,7 @@ Public Class FRM_Bematech
             Caminho = OpenFuncao.LeDadoArquivoIni("Sistema", "Path", "C:\Bematech\", "C:\WINDOWS\System32\BemaFI32.ini")
             ' An empty path returns False either way. Only with Alerta set does the user see a
             ' warning.
-            If StrCmp(Caminho, "") = 0 Then
+            If StrComp(Caminho, "") = 0 Then
                 If Alerta = True Then
                     OpenFuncao.MontaMsgBox("O diretório para geração do arquivo Cotepe nao está configurado !", 2, "BEMATECH")
                     Exit Try
@@ -154,7 +154,7 @@ Public Class FRM_Bematech
             'preenche a grade com os arquivos gerados
             For Each Arquivo In DiretorioInf.GetFiles("BEF*")
                 ' Files starting with BEF but ending in .mfd are never listed.
-                If StrCmp(Arquivo.Extension, ".mfd") = 0 Then
+                If StrComp(Arquivo.Extension, ".mfd") = 0 Then
                 Else
                     dr = dt.NewRow
                     dr.Item("Arquivo") = Arquivo.FullName
@@ -297,7 +297,7 @@ Public Class FRM_Bematech
                 ' The mark is read from the cell's display text, so only rows whose Marcar cell
                 ' shows "Checked" go into the archive. The loop runs over DataRowCount, which
                 ' covers just the rows left by the grid filter.
-                If StrCmp(GridView1.GetRowCellDisplayText(i, "Marcar"), "Checked") = 0 Then
+                If StrComp(GridView1.GetRowCellDisplayText(i, "Marcar"), "Checked") = 0 Then
                     AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(i, "Arquivo"), VazioTxt)
                 End If
             Next
@@ -321,7 +321,7 @@ Public Class FRM_Bematech
             Dim Result, Destinatario, Rementente As String
             Result = InputBox("Confirme o seu e-mail:", "BEMATECH", OpenFuncao.LeDadoArquivoIni("ECF", "Email Cliente", "", "C:\Ms\Sellerionet\Sellerionet.ini"))
             ' An empty answer or a cancelled box ends the send with no message.
-            If StrCmp(Result, "") = 0 Then
+            If StrComp(Result, "") = 0 Then
                 Return False
             End If
             ' The address is written back to the ini only when it validates, so the next run
@@ -334,7 +334,7 @@ Public Class FRM_Bematech
 
             Rementente = Result
             Result = InputBox("Confirme o e-mail do contador:", "BEMATECH", OpenFuncao.LeDadoArquivoIni("ECF", "Email Contador", "", "C:\Ms\Sellerionet\Sellerionet.ini"))
-            If StrCmp(Result, "") = 0 Then
+            If StrComp(Result, "") = 0 Then
                 Return False
             End If
             If OpenFuncao.ValidaEMail(Result) = True Then

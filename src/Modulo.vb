@@ -68,7 +68,7 @@ Module Modulo
     ''' Caminho are joined to file names directly, so both need a trailing separator. Returns False
     ''' when the zip is missing or any step throws.
     ''' </summary>
-    Public Function ZipExtrairArquivo(ByVal Controle, ByVal CaminhoZIP As String, ByVal NomeArquivoZip As String, ByVal Caminho As String, ByVal NomeArquivo As String, ByVal Senha As String) As Boolean
+    Public Function ZipExtrairArquivo(ByVal Controle As Object, ByVal CaminhoZIP As String, ByVal NomeArquivoZip As String, ByVal Caminho As String, ByVal NomeArquivo As String, ByVal Senha As String) As Boolean
         ZipExtrairArquivo = False
 
         Try
@@ -179,7 +179,7 @@ Module Modulo
     ''' trimmed. Mid on a short key returns a shorter or empty string instead of failing, which lets
     ''' shorter keys load with the defaults further down. Returns True only if every check passes.
     ''' </summary>
-    Public Function AtribuiLicenca(ByVal ChaveGeral As String, ByVal Formulario) As Boolean
+    Public Function AtribuiLicenca(ByVal ChaveGeral As String, ByVal Formulario As Object) As Boolean
         OpenFuncao.RotinaErro = OpenFuncao.RotinaErro & "_AtribuiLicenca1"
 
         AtribuiLicenca = False
@@ -204,7 +204,7 @@ Module Modulo
             ' The terminal number is the till number plus 31: till 5 gives terminal 36.
             OpenFuncao.TerminalNumero = CDbl(Mid(ChaveGeral, 11, 2).Trim) + 31
 
-            If DateDiff(DateInterval.Day, Now.ToShortDateString, CDate(Trim(UCase(Mid(ChaveGeral, 1331, 10))))) <= 7 Then
+            If DateDiff(DateInterval.Day, DateValue(Now.ToShortDateString), CDate(Trim(UCase(Mid(ChaveGeral, 1331, 10))))) <= 7 Then
             End If
 
             ' The licence is refused only when today is after the renewal date. On the date itself
@@ -367,7 +367,7 @@ Module Modulo
         End Try
     End Function
 
-    Public Function RevalidacaoLicenca(ByVal Formulario, ByVal txtSerie As String, ByVal txtComputador As String, ByVal Chave1 As String, ByVal Chave2 As String) As Boolean
+    Public Function RevalidacaoLicenca(ByVal Formulario As Object, ByVal txtSerie As String, ByVal txtComputador As String, ByVal Chave1 As String, ByVal Chave2 As String) As Boolean
         RevalidacaoLicenca = False
 
         Try
@@ -481,7 +481,7 @@ Module Modulo
     ''' Also sets Enabled, which BloqueiaMenu leaves unchanged, so an item disabled elsewhere comes
     ''' back usable.
     ''' </summary>
-    Public Sub DesbloqueiaMenu(ByVal Botao, ByVal Atalho As Shortcut)
+    Public Sub DesbloqueiaMenu(ByVal Botao As Object, ByVal Atalho As Shortcut)
         Try
             Botao.Enabled = True
             Botao.Shortcut = Atalho
@@ -508,7 +508,7 @@ Module Modulo
     ''' <summary>
     ''' Objeto is late bound and needs Text, Enabled and Focus. No return value is assigned.
     ''' </summary>
-    Public Function LimpaeFoco(ByVal Objeto, ByVal Limpa As Boolean)
+    Public Function LimpaeFoco(ByVal Objeto As Object, ByVal Limpa As Boolean)
         Try
             If Limpa Then Objeto.text = ""
             Objeto.Enabled = True
@@ -718,7 +718,7 @@ Module Modulo
     ''' Caminho and CaminhoZIP need a trailing separator. With DirInteiro, only files directly in
     ''' Caminho are added, and subfolders are skipped.
     ''' </summary>
-    Public Function ZipaArquivo(ByVal Controle, ByVal CaminhoZIP As String, ByVal NomeArquivoZip As String, ByVal Caminho As String, ByVal NomeArquivo As String, ByVal DirInteiro As Boolean, ByVal Password As String) As Boolean
+    Public Function ZipaArquivo(ByVal Controle As Object, ByVal CaminhoZIP As String, ByVal NomeArquivoZip As String, ByVal Caminho As String, ByVal NomeArquivo As String, ByVal DirInteiro As Boolean, ByVal Password As String) As Boolean
         ZipaArquivo = False
 
         OpenFuncao.RotinaErro = "ZipaArquivo"

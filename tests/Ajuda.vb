@@ -1,0 +1,123 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Threading
+
+' Shared by the tests: a working folder of their own, a user who answers the modal dialogs, and
+' an SMTP server on 127.0.0.1:25 (the forms' SMTP host names point there through /etc/hosts).
+Public Class TesteBase
+    Implements IDisposable
+
+    ' What each dialog showed, in order: "Titulo|Mensagem".
+    Protected ReadOnly Mostrados As New List(Of String)
+    Private ReadOnly Respostas As New Queue(Of String)
+    Private ReadOnly Relogio As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    Public Sub New()
+        Dim Pasta As String = Path.Combine(Path.GetTempPath(), "cotepe-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Pasta)
+        Environment.CurrentDirectory = Pasta
+        AddHandler Relogio.Tick, AddressOf Responde
+        Relogio.Start()
+    End Sub
+
+    ' Answers of the coming dialogs, in order: a button text ("Yes", "No", "OK"), or for an
+    ' InputBox the text to type (OK is pressed after it).
+    Protected Sub Responder(ByVal ParamArray Textos() As String)
+        For Each Texto As String In Textos
+            Respostas.Enqueue(Texto)
+        Next
+    End Sub
+
+    Private Sub Responde(ByVal sender As Object, ByVal e As EventArgs)
+        For Each Janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not Janela.Modal OrElse Janela.Tag IsNot Nothing Then Continue For
+            Dim Campo = Janela.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim Caixa As TextBox = Janela.Controls.OfType(Of TextBox).FirstOrDefault()
+            Dim Texto As String
+            If Campo IsNot Nothing Then
+                Texto = CStr(Campo.GetValue(Janela))
+            ElseIf Caixa IsNot Nothing Then
+                Texto = Janela.Controls.OfType(Of Label).First().Text
+            Else
+                Continue For
+            End If
+            Mostrados.Add(Janela.Text & "|" & Texto)
+            Janela.Tag = "respondida"
+            Dim Resposta As String = If(Respostas.Count > 0, Respostas.Dequeue(), "OK")
+            If Caixa IsNot Nothing Then
+                Caixa.Text = Resposta
+                Resposta = "OK"
+            End If
+            Janela.Controls.OfType(Of Button).First(Function(b) b.Text = Resposta).PerformClick()
+        Next
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Relogio.Stop()
+    End Sub
+End Class
+
+' Takes the mails of one test on 127.0.0.1:25 and keeps each message as text.
+Public Class ServidorSmtp
+    Implements IDisposable
+
+    Public ReadOnly Mensagens As New List(Of String)
+    Private ReadOnly Ouvinte As New TcpListener(IPAddress.Loopback, 25)
+    Private ReadOnly Linha As Thread
+
+    Public Sub New()
+        Ouvinte.Start()
+        Linha = New Thread(AddressOf Atende) With {.IsBackground = True}
+        Linha.Start()
+    End Sub
+
+    Private Sub Atende()
+        Try
+            Do
+                Using Cliente As TcpClient = Ouvinte.AcceptTcpClient(), Fluxo = Cliente.GetStream(),
+                      Leitor As New StreamReader(Fluxo), Escritor As New StreamWriter(Fluxo) With {.AutoFlush = True, .NewLine = vbCrLf}
+                    Escritor.WriteLine("220 teste")
+                    Do
+                        Dim Comando As String = Leitor.ReadLine()
+                        If Comando Is Nothing Then Exit Do
+                        Select Case UCase(Left(Comando, 4))
+                            Case "DATA"
+                                Escritor.WriteLine("354 fim com .")
+                                Dim Texto As New Text.StringBuilder
+                                Dim Parte As String = Leitor.ReadLine()
+                                Do Until Parte = "."
+                                    Texto.AppendLine(Parte)
+                                    Parte = Leitor.ReadLine()
+                                Loop
+                                SyncLock Mensagens
+                                    Mensagens.Add(Texto.ToString())
+                                End SyncLock
+                                Escritor.WriteLine("250 ok")
+                            Case "QUIT"
+                                Escritor.WriteLine("221 fim")
+                                Exit Do
+                            Case Else
+                                Escritor.WriteLine("250 ok")
+                        End Select
+                    Loop
+                End Using
+            Loop
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ' The names of the files in the zip attached to the message.
+    Public Shared Function ArquivosDoZip(ByVal Mensagem As String) As List(Of String)
+        Dim Inicio As Integer = Mensagem.IndexOf(vbCrLf & vbCrLf, Mensagem.IndexOf("Content-Disposition: attachment"))
+        Dim Fim As Integer = Mensagem.IndexOf("--", Inicio)
+        Dim Bytes() As Byte = Convert.FromBase64String(Mensagem.Substring(Inicio, Fim - Inicio).Trim())
+        Using Zip As New IO.Compression.ZipArchive(New MemoryStream(Bytes))
+            Return Zip.Entries.Select(Function(e) e.FullName).OrderBy(Function(n) n).ToList()
+        End Using
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ouvinte.Stop()
+    End Sub
+End Class
