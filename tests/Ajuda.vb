@@ -22,7 +22,7 @@ Public Class TesteBase
     End Sub
 
     ' Answers of the coming dialogs, in order: a button text ("Yes", "No", "OK"), or for an
-    ' InputBox the text to type (OK is pressed after it).
+    ' InputBox the text to type (OK is pressed after it). With none left, the first button.
     Protected Sub Responder(ByVal ParamArray Textos() As String)
         For Each Texto As String In Textos
             Respostas.Enqueue(Texto)
@@ -44,18 +44,86 @@ Public Class TesteBase
             End If
             Mostrados.Add(Janela.Text & "|" & Texto)
             Janela.Tag = "respondida"
-            Dim Resposta As String = If(Respostas.Count > 0, Respostas.Dequeue(), "OK")
+            Dim Resposta As String = If(Respostas.Count > 0, Respostas.Dequeue(), "")
             If Caixa IsNot Nothing Then
                 Caixa.Text = Resposta
                 Resposta = "OK"
             End If
-            Janela.Controls.OfType(Of Button).First(Function(b) b.Text = Resposta).PerformClick()
+            Janela.Controls.OfType(Of Button).First(Function(b) b.Text = Resposta OrElse Resposta = "").PerformClick()
         Next
     End Sub
 
+    Protected Function Mostrou(ByVal Mensagem As String) As Boolean
+        Return Mostrados.Any(Function(m) m.Contains(Mensagem))
+    End Function
+
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
         Relogio.Stop()
+        For Each Janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Janela.Dispose()
+        Next
     End Sub
+End Class
+
+' One brand screen as the user sees it, opened after the model was picked as the chooser does.
+Public Class Tela
+    Public ReadOnly Janela As Form
+    Public ReadOnly Pasta As String
+    Public ReadOnly Prefixo As String
+
+    Public Sub New(ByVal Marca As String)
+        Select Case Marca
+            Case "Bematech"
+                Modulo.OpenFuncao.Config_Perifericos_Modelo_ECF = "BEMATECH MP2000"
+                Janela = New FRM_Bematech : Pasta = "C:\Bematech" : Prefixo = "BEF"
+            Case "Daruma"
+                Modulo.OpenFuncao.Config_Perifericos_Modelo_ECF = "DARUMA 600"
+                Janela = New FRM_Daruma : Pasta = "C:\DARUMA" : Prefixo = "DR"
+            Case Else
+                Modulo.OpenFuncao.Config_Perifericos_Modelo_ECF = "EPSON"
+                Janela = New FRM_Epson : Pasta = "C:\Epson" : Prefixo = "EP"
+        End Select
+    End Sub
+
+    ' The printer's files for the three days 14, 15 and 16/12/2026, before the screen opens.
+    Public Function ComTresDias() As Tela
+        Modulo.OpenECF.CotepeArquivoECF(Modulo.OpenFuncao.Config_Perifericos_Modelo_ECF, "14/12/2026", "16/12/2026")
+        Return Abre()
+    End Function
+
+    Public Function Abre() As Tela
+        Janela.Show()
+        Application.DoEvents()
+        Return Me
+    End Function
+
+    ' The menu "Operações": 0 Gerar Arquivo (F2), 1 Selecionar pelo Periodo (F3), 2 Marcar Todos (F8),
+    ' 3 Desmarcar Todos (F9), 4 Enviar por Email, 5 Sair.
+    Public Sub Menu(ByVal Item As Integer)
+        Janela.Menu.MenuItems(0).MenuItems(Item).PerformClick()
+    End Sub
+
+    Public Function Data(ByVal Nome As String) As DevExpress.XtraEditors.DateEdit
+        Return CType(Janela.Controls.Find(Nome, True)(0), DevExpress.XtraEditors.DateEdit)
+    End Function
+
+    Public Sub Periodo(ByVal Inicio As Date, ByVal Fim As Date)
+        Data("txtDataInicio").DateTime = Inicio
+        Data("txtDataFim").DateTime = Fim
+    End Sub
+
+    Public Function Grade() As DevExpress.XtraGrid.Views.Grid.GridView
+        Return CType(CType(Janela.Controls.Find("GridControl1", True)(0), DevExpress.XtraGrid.GridControl).MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+    End Function
+
+    ' The cell texts of one column over the rows the grid shows.
+    Public Function Coluna(ByVal Campo As String) As List(Of String)
+        Return Enumerable.Range(0, Grade().DataRowCount).Select(Function(i) Grade().GetRowCellDisplayText(i, Campo)).ToList()
+    End Function
+
+    Public Function Extensoes() As List(Of String)
+        Return New DirectoryInfo(Pasta).GetFiles().Select(Function(f) f.Extension).OrderBy(Function(x) x).ToList()
+    End Function
 End Class
 
 ' Takes the mails of one test on 127.0.0.1:25 and keeps each message as text.
@@ -65,8 +133,11 @@ Public Class ServidorSmtp
     Public ReadOnly Mensagens As New List(Of String)
     Private ReadOnly Ouvinte As New TcpListener(IPAddress.Loopback, 25)
     Private ReadOnly Linha As Thread
+    Private ReadOnly Recusa As Boolean
 
-    Public Sub New()
+    ' With Recusa the server refuses every mail.
+    Public Sub New(Optional ByVal Recusa As Boolean = False)
+        Me.Recusa = Recusa
         Ouvinte.Start()
         Linha = New Thread(AddressOf Atende) With {.IsBackground = True}
         Linha.Start()
@@ -77,7 +148,7 @@ Public Class ServidorSmtp
             Do
                 Using Cliente As TcpClient = Ouvinte.AcceptTcpClient(), Fluxo = Cliente.GetStream(),
                       Leitor As New StreamReader(Fluxo), Escritor As New StreamWriter(Fluxo) With {.AutoFlush = True, .NewLine = vbCrLf}
-                    Escritor.WriteLine("220 teste")
+                    Escritor.WriteLine(If(Recusa, "554 recusado", "220 teste"))
                     Do
                         Dim Comando As String = Leitor.ReadLine()
                         If Comando Is Nothing Then Exit Do
@@ -109,7 +180,7 @@ Public Class ServidorSmtp
 
     ' The names of the files in the zip attached to the message.
     Public Shared Function ArquivosDoZip(ByVal Mensagem As String) As List(Of String)
-        Dim Inicio As Integer = Mensagem.IndexOf(vbCrLf & vbCrLf, Mensagem.IndexOf("Content-Disposition: attachment"))
+        Dim Inicio As Integer = Mensagem.IndexOf(vbLf & vbLf, Mensagem.IndexOf("content-disposition: attachment", StringComparison.OrdinalIgnoreCase))
         Dim Fim As Integer = Mensagem.IndexOf("--", Inicio)
         Dim Bytes() As Byte = Convert.FromBase64String(Mensagem.Substring(Inicio, Fim - Inicio).Trim())
         Using Zip As New IO.Compression.ZipArchive(New MemoryStream(Bytes))
