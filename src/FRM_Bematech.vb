@@ -144,8 +144,8 @@ Public Class FRM_Bematech
                     Return False
                 End If
             Else
-                ' The listing always reads this folder once the ini entry is not empty.
-                CaminhoArz = "C:\Bematech"
+                ' The configured folder, without its trailing separator: the zip name adds one.
+                CaminhoArz = Caminho.TrimEnd("\"c)
             End If
             PreparaDataset()
             VerificaDiretorio(CaminhoArz)
@@ -290,18 +290,21 @@ Public Class FRM_Bematech
             End If
 
             AxActiveZip1.CreateZip(ArquivoFinalEmail, VazioTxt)
-            AxActiveZip1.PreservePaths = False
-            AxActiveZip1.BasePath = VazioTxt
-            Dim i As Integer
-            For i = 0 To GridView1.DataRowCount - 1
-                ' The mark is read from the cell's display text, so only rows whose Marcar cell
-                ' shows "Checked" go into the archive. The loop runs over DataRowCount, which
-                ' covers just the rows left by the grid filter.
-                If StrComp(GridView1.GetRowCellDisplayText(i, "Marcar"), "Checked") = 0 Then
-                    AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(i, "Arquivo"), VazioTxt)
-                End If
-            Next
-            AxActiveZip1.Close()
+            Try
+                AxActiveZip1.PreservePaths = False
+                AxActiveZip1.BasePath = VazioTxt
+                Dim i As Integer
+                For i = 0 To GridView1.DataRowCount - 1
+                    ' The mark is read from the cell's display text, so only rows whose Marcar cell
+                    ' shows "Checked" go into the archive. The loop runs over DataRowCount, which
+                    ' covers just the rows left by the grid filter.
+                    If StrComp(GridView1.GetRowCellDisplayText(i, "Marcar"), "Checked") = 0 Then
+                        AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(i, "Arquivo"), VazioTxt)
+                    End If
+                Next
+            Finally
+                AxActiveZip1.Close()
+            End Try
             EnviaArquivoEmail(ArquivoFinalEmail)
 
         Catch ex As Exception
@@ -367,7 +370,7 @@ Public Class FRM_Bematech
             Msg = Msg & "Inscricao: " & OpenFuncao.ConfigIE & "<BR>"
             Msg = Msg & Space(1) & "<BR>"
             Msg = Msg & "O arquivo anexo está zipado, por favor descompacte o seu conteúdo em uma pasta para poder enviar os arquivos para o site." & "<BR>"
-            If OpenFuncaoInternet.EnviarEmail(Destinatario, Rementente, "smtp.servidor.example", "Arquivo Cotepe Zipado", Arquivo, Msg, "envio@servidor.example", "SENHA_SMTP") = True Then
+            If OpenFuncaoInternet.EnviarEmail(Destinatario, Rementente, "smtp.servidor.example", "Arquivo Cotepe Zipado", Arquivo, Msg, OpenFuncao.LeDadoArquivoIni("BEMATECH", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), OpenFuncao.LeDadoArquivoIni("BEMATECH", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
                 OpenFuncao.MontaMsgBox("E-mail enviado com sucesso !", 1, "Envio de e-mail")
             Else
                 OpenFuncao.MontaMsgBox("Problemas ao enviar e-mail !", 3, "Envio de e-mail")

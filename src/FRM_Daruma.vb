@@ -142,10 +142,9 @@ Public Class FRM_Daruma
                     Exit Function
                 End If
             End If
-            ' Only a non-empty configured path is required here. The files are always listed from
-            ' the fixed C:\DARUMA folder, whatever the configured value is.
+            ' The files are listed from the configured path, which must not be empty.
             If Modulo.OpenECF.RetornoTexto <> "" Then
-                CaminhoArz = "C:\DARUMA"
+                CaminhoArz = Modulo.OpenECF.RetornoTexto
             Else
                 If Alerta = False Then
                     CotepeExibeArquivo = False
@@ -282,17 +281,20 @@ Public Class FRM_Daruma
                 System.IO.File.Delete(Arquivo)
             End If
             AxActiveZip1.CreateZip(Arquivo, Modulo.VazioTxt)
-            AxActiveZip1.PreservePaths = False
-            AxActiveZip1.BasePath = Modulo.VazioTxt
-            Dim QtdRow As Integer = 0
-            For QtdRow = 0 To GridView1.DataRowCount - 1
-                ' The mark is tested through the cell display text. The value added to the zip is
-                ' the full path stored in Arquivo.
-                If GridView1.GetRowCellDisplayText(QtdRow, "Marcar") = "Checked" Then
-                    AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(QtdRow, "Arquivo"), Modulo.VazioTxt)
-                End If
-            Next QtdRow
-            AxActiveZip1.Close()
+            Try
+                AxActiveZip1.PreservePaths = False
+                AxActiveZip1.BasePath = Modulo.VazioTxt
+                Dim QtdRow As Integer = 0
+                For QtdRow = 0 To GridView1.DataRowCount - 1
+                    ' The mark is tested through the cell display text. The value added to the zip is
+                    ' the full path stored in Arquivo.
+                    If GridView1.GetRowCellDisplayText(QtdRow, "Marcar") = "Checked" Then
+                        AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(QtdRow, "Arquivo"), Modulo.VazioTxt)
+                    End If
+                Next QtdRow
+            Finally
+                AxActiveZip1.Close()
+            End Try
             ' The archive is closed before EnviaArquivoEmail checks that it exists and attaches
             ' it.
             Call EnviaArquivoEmail(Arquivo)
@@ -360,7 +362,7 @@ Public Class FRM_Daruma
             Mensagem = Mensagem & "Inscricao: " & Modulo.OpenFuncao.ConfigIE & "<BR>"
             Mensagem = Mensagem & Space(1) & "<BR>"
             Mensagem = Mensagem & "O arquivo anexo está zipado, por favor descompacte o seu conteúdo em uma pasta para poder enviar os arquivos para o site.<BR>"
-            If Modulo.OpenFuncaoInternet.EnviarEmail(EmailContador, EmailCliente, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo & "", Mensagem, "remetente@mail.example", "<SMTP_PASSWORD>") = True Then
+            If Modulo.OpenFuncaoInternet.EnviarEmail(EmailContador, EmailCliente, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo & "", Mensagem, Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
                 Modulo.OpenFuncao.MontaMsgBox("E-mail enviado com sucesso !", 1, "Envio de e-mail")
             Else
                 Modulo.OpenFuncao.MontaMsgBox("Problemas ao enviar e-mail !", 3, "Envio de e-mail")

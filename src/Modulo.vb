@@ -89,10 +89,13 @@ Module Modulo
             ' The password is set before OpenZip.
             Controle.Password = Senha
             Controle.OpenZip(CaminhoZIP & NomeArquivoZip)
-            Controle.PreservePaths = False
-            Controle.BasePath = Caminho
-            Controle.ExtractFile(NomeArquivo)
-            Controle.Close()
+            Try
+                Controle.PreservePaths = False
+                Controle.BasePath = Caminho
+                Controle.ExtractFile(NomeArquivo)
+            Finally
+                Controle.Close()
+            End Try
 
             ZipExtrairArquivo = True
 
@@ -439,6 +442,7 @@ Module Modulo
             '# An error occured, return false.
             Checkconnection = False
         Finally
+            If Not (webresp Is Nothing) Then webresp.Close()
             webresp = Nothing
         End Try
 
@@ -742,25 +746,28 @@ Module Modulo
             ' An empty Password does not clear one set earlier on the same control.
             If Password <> "" Then Controle.Password = Password
             Controle.CreateZip(CaminhoZIP & NomeArquivoZip, "")
-            Controle.PreservePaths = False
+            Try
+                Controle.PreservePaths = False
 
 
-            '### Alterado, para caso de impressoras em rede
-            Controle.BasePath = ""
+                '### Alterado, para caso de impressoras em rede
+                Controle.BasePath = ""
 
-            If DirInteiro = False Then
-                Controle.AddFile(Caminho & NomeArquivo, "")
-            Else
-                Dim diretorio As New DirectoryInfo(Caminho)
-                Dim diretorio2() As FileInfo = diretorio.GetFiles("*.*")
-                Dim conta As Integer
-                For conta = 0 To diretorio2.Length - 1
-                    Dim arquivo As FileInfo = diretorio2(conta)
-                    Controle.AddFile(Caminho & arquivo.Name, "")
-                Next
-            End If
+                If DirInteiro = False Then
+                    Controle.AddFile(Caminho & NomeArquivo, "")
+                Else
+                    Dim diretorio As New DirectoryInfo(Caminho)
+                    Dim diretorio2() As FileInfo = diretorio.GetFiles("*.*")
+                    Dim conta As Integer
+                    For conta = 0 To diretorio2.Length - 1
+                        Dim arquivo As FileInfo = diretorio2(conta)
+                        Controle.AddFile(Caminho & arquivo.Name, "")
+                    Next
+                End If
 
-            Controle.Close()
+            Finally
+                Controle.Close()
+            End Try
             ZipaArquivo = True
 
         Catch Err As Exception

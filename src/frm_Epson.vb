@@ -321,23 +321,26 @@ Public Class FRM_Epson
             If IO.File.Exists(Arquivo) Then IO.File.Delete(Arquivo)
 
             AxActiveZip1.CreateZip(Arquivo, VazioTxt)
-            AxActiveZip1.PreservePaths = False
-            AxActiveZip1.BasePath = VazioTxt
+            Try
+                AxActiveZip1.PreservePaths = False
+                AxActiveZip1.BasePath = VazioTxt
 
-            ' Only rows still visible after the filter are checked, so ticked rows hidden by a
-            ' filter are left out of the zip.
-            For iCt = 0 To GridView1.DataRowCount - 1
+                ' Only rows still visible after the filter are checked, so ticked rows hidden by a
+                ' filter are left out of the zip.
+                For iCt = 0 To GridView1.DataRowCount - 1
 
-                If GridView1.GetRowCellDisplayText(iCt, "Marcar") = "Checked" Then
+                    If GridView1.GetRowCellDisplayText(iCt, "Marcar") = "Checked" Then
 
-                    ' The Arquivo column holds the full path of each file.
-                    AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(iCt, "Arquivo"), VazioTxt)
+                        ' The Arquivo column holds the full path of each file.
+                        AxActiveZip1.AddFile(GridView1.GetRowCellDisplayText(iCt, "Arquivo"), VazioTxt)
 
-                End If
+                    End If
 
-            Next
+                Next
 
-            AxActiveZip1.Close()
+            Finally
+                AxActiveZip1.Close()
+            End Try
 
             EnviaArquivoEmail(Arquivo)
 
@@ -417,7 +420,7 @@ Public Class FRM_Epson
 
             ' The accountant's address goes first and the customer's second. The zip built from
             ' the ticked rows is the attachment.
-            If OpenFuncaoInternet.EnviarEmail(EmailContador, Email, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo, Corpo, "sender@mail.example", "<SMTP_PASSWORD>") Then
+            If OpenFuncaoInternet.EnviarEmail(EmailContador, Email, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo, Corpo, OpenFuncao.LeDadoArquivoIni("Epson", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), OpenFuncao.LeDadoArquivoIni("Epson", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) Then
                 OpenFuncao.MontaMsgBox("E-mail enviado com sucesso !", 1, "Envio de e-mail")
             Else
                 OpenFuncao.MontaMsgBox("Problemas ao enviar e-mail !", 3, "Envio de e-mail")

@@ -19,7 +19,7 @@ Namespace MisterNetECF
         Private Function Fabricante(ByVal Modelo As String, ByRef Prefixo As String, ByRef Pasta As String) As Boolean
             Modelo = UCase(Trim(Modelo & ""))
             If Modelo.StartsWith("BEMATECH") Then
-                Prefixo = "BEF" : Pasta = "C:\Bematech"
+                Prefixo = "BEF" : Pasta = PastaBematech()
             ElseIf Modelo.StartsWith("DARUMA") Then
                 Prefixo = "DR" : Pasta = "C:\DARUMA"
             ElseIf Modelo.StartsWith("EPSON") Then
@@ -28,6 +28,18 @@ Namespace MisterNetECF
                 Return False
             End If
             Return True
+        End Function
+
+        ' The Bematech DLL writes into the Path that BemaFI32.ini gives under [Sistema].
+        Private Function PastaBematech() As String
+            Dim Ini As String = "C:\WINDOWS\System32\BemaFI32.ini", Secao As String = ""
+            If File.Exists(Ini) Then
+                For Each Linha As String In File.ReadAllLines(Ini)
+                    If Linha.Trim.StartsWith("[") Then Secao = Linha.Trim
+                    If Secao = "[Sistema]" AndAlso Linha.Trim.StartsWith("Path=") Then Return Linha.Trim.Substring(5).TrimEnd("\"c)
+                Next
+            End If
+            Return "C:\Bematech"
         End Function
 
         Public Function AbrePortaECF(ByVal Modelo As String, ByVal Porta As String) As Boolean

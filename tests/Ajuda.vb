@@ -126,11 +126,13 @@ Public Class Tela
     End Function
 End Class
 
-' Takes the mails of one test on 127.0.0.1:25 and keeps each message as text.
+' Takes the mails of one test on 127.0.0.1:25 and keeps each message as text, and the account
+' that each AUTH LOGIN gave.
 Public Class ServidorSmtp
     Implements IDisposable
 
     Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Contas As New List(Of String)
     Private ReadOnly Ouvinte As New TcpListener(IPAddress.Loopback, 25)
     Private ReadOnly Linha As Thread
     Private ReadOnly Recusa As Boolean
@@ -153,6 +155,14 @@ Public Class ServidorSmtp
                         Dim Comando As String = Leitor.ReadLine()
                         If Comando Is Nothing Then Exit Do
                         Select Case UCase(Left(Comando, 4))
+                            Case "EHLO"
+                                Escritor.WriteLine("250-teste" & vbCrLf & "250 AUTH LOGIN")
+                            Case "AUTH"
+                                Escritor.WriteLine("334 VXNlcm5hbWU6")
+                                Contas.Add(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Leitor.ReadLine())))
+                                Escritor.WriteLine("334 UGFzc3dvcmQ6")
+                                Contas.Add(Text.Encoding.UTF8.GetString(Convert.FromBase64String(Leitor.ReadLine())))
+                                Escritor.WriteLine("235 ok")
                             Case "DATA"
                                 Escritor.WriteLine("354 fim com .")
                                 Dim Texto As New Text.StringBuilder

@@ -18,6 +18,17 @@ Public Class TelasTests
         Assert.EndsWith(Brand.Prefixo & "000451.IC7", Brand.Coluna("Arquivo")(0))
     End Sub
 
+    ' The Bematech folder is the one that BemaFI32.ini names, not a fixed one.
+    <Fact>
+    Public Sub BematechListaAPastaDoBemaFI32()
+        File.WriteAllText("C:\WINDOWS\System32\BemaFI32.ini", "[Sistema]" & vbCrLf & "Path=C:\Cotepe\" & vbCrLf)
+        Directory.CreateDirectory("C:\Cotepe")
+        File.WriteAllText(Path.Combine("C:\Cotepe", "BEF000451.IC7"), "")
+        Dim Brand As Tela = New Tela("Bematech").Abre()
+        Assert.Equal({"18/12/2007"}, Brand.Coluna("Data"))
+        Assert.EndsWith(Path.Combine("C:\Cotepe", "BEF000451.IC7"), Brand.Coluna("Arquivo")(0))
+    End Sub
+
     <Theory>
     <InlineData("Bematech")>
     <InlineData("Daruma")>
@@ -87,11 +98,14 @@ Public Class TelasTests
         Brand.Periodo(#12/15/2026#, #12/16/2026#)
         Brand.Menu(1)
         Brand.Menu(2)
+        Directory.CreateDirectory("C:\Ms\Sellerionet")
+        File.WriteAllText("C:\Ms\Sellerionet\Sellerionet.ini", "[" & Marca & "]" & vbCrLf & "Usuario Smtp=conta@loja.example" & vbCrLf & "Senha Smtp=segredo" & vbCrLf)
         Using Servidor As New ServidorSmtp
             Responder("cliente@loja.example", "contador@escritorio.example", "Yes", "OK")
             Brand.Menu(4)
             Assert.True(Mostrou("E-mail enviado com sucesso !"))
             Assert.Equal({Brand.Prefixo & "000451.FCQ", Brand.Prefixo & "000451.GCQ"}, ServidorSmtp.ArquivosDoZip(Servidor.Mensagens.Single()))
+            Assert.Equal({"conta@loja.example", "segredo"}, Servidor.Contas)
         End Using
         Dim Ini As String = File.ReadAllText("C:\Ms\Sellerionet\Sellerionet.ini")
         Assert.Contains("Email Cliente=cliente@loja.example", Ini)
