@@ -17,7 +17,7 @@ Public Class FRM_Bematech
     Private dr As DataRow
     Private CaminhoArz As String
 
-    Private Sub FRM_Daruma_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FRM_Bematech_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             If PageLoadFRM() = False Then
                 Me.Close()
@@ -202,8 +202,7 @@ Public Class FRM_Bematech
     End Sub
     Private Function PreparaDataset() As Boolean
         Dim Retorno As Boolean = False
-        Dim RotinaAtual As String = "PreparaDataset"
-        OpenFuncao.RotinaErro = RotinaAtual
+        OpenFuncao.RotinaErro = "PreparaDataset"
         Try
             ' Each call builds a new table, so listing again never duplicates rows.
             ds = New DataSet
@@ -235,7 +234,6 @@ Public Class FRM_Bematech
     Private Sub pbMenuSelecionaPeriodo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbMenuSelecionaPeriodo.Click
         Try
             Dim Column As GridColumn = GridView1.Columns.Item("Data")
-            Dim ColumnFilterType As ColumnFilterType = DevExpress.XtraGrid.Columns.ColumnFilterType.Value
             Dim Criterio As String
             ' The date literals are built month/day/year. For example, a start of 18/12 gives
             ' #12/18/... 00:00:00.00000#. The end bound is midnight, but it still takes in the
@@ -244,7 +242,7 @@ Public Class FRM_Bematech
 
             ' This replaces any earlier filter on the Data column. The last argument is only the
             ' caption shown for the filter.
-            Column.FilterInfo = New ColumnFilterInfo(ColumnFilterType, Nothing, Criterio, "(([Data]>='" & txtDataInicio.Text & "' AND [Data]<= '" & txtDataFim.Text & "'))")
+            Column.FilterInfo = New ColumnFilterInfo(ColumnFilterType.Value, Nothing, Criterio, "(([Data]>='" & txtDataInicio.Text & "' AND [Data]<= '" & txtDataFim.Text & "'))")
             GridView1.OptionsView.ColumnAutoWidth = True
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -321,7 +319,7 @@ Public Class FRM_Bematech
                 OpenFuncao.MontaMsgBox("Nenhum arquivo na lista para ser enviado !", 2, "BEMATECH")
                 Exit Try
             End If
-            Dim Result, Destinatario, Rementente As String
+            Dim Result, Destinatario, Remetente As String
             Result = InputBox("Confirme o seu e-mail:", "BEMATECH", OpenFuncao.LeDadoArquivoIni("ECF", "Email Cliente", "", "C:\Ms\Sellerionet\Sellerionet.ini"))
             ' An empty answer or a cancelled box ends the send with no message.
             If StrComp(Result, "") = 0 Then
@@ -335,7 +333,7 @@ Public Class FRM_Bematech
                 Return False
             End If
 
-            Rementente = Result
+            Remetente = Result
             Result = InputBox("Confirme o e-mail do contador:", "BEMATECH", OpenFuncao.LeDadoArquivoIni("ECF", "Email Contador", "", "C:\Ms\Sellerionet\Sellerionet.ini"))
             If StrComp(Result, "") = 0 Then
                 Return False
@@ -370,7 +368,7 @@ Public Class FRM_Bematech
             Msg = Msg & "Inscricao: " & OpenFuncao.ConfigIE & "<BR>"
             Msg = Msg & Space(1) & "<BR>"
             Msg = Msg & "O arquivo anexo está zipado, por favor descompacte o seu conteúdo em uma pasta para poder enviar os arquivos para o site." & "<BR>"
-            If OpenFuncaoInternet.EnviarEmail(Destinatario, Rementente, "smtp.servidor.example", "Arquivo Cotepe Zipado", Arquivo, Msg, OpenFuncao.LeDadoArquivoIni("BEMATECH", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), OpenFuncao.LeDadoArquivoIni("BEMATECH", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
+            If OpenFuncaoInternet.EnviarEmail(Destinatario, Remetente, "smtp.servidor.example", "Arquivo Cotepe Zipado", Arquivo, Msg, OpenFuncao.LeDadoArquivoIni("BEMATECH", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), OpenFuncao.LeDadoArquivoIni("BEMATECH", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
                 OpenFuncao.MontaMsgBox("E-mail enviado com sucesso !", 1, "Envio de e-mail")
             Else
                 OpenFuncao.MontaMsgBox("Problemas ao enviar e-mail !", 3, "Envio de e-mail")

@@ -362,7 +362,7 @@ Public Class FRM_Daruma
             Mensagem = Mensagem & "Inscricao: " & Modulo.OpenFuncao.ConfigIE & "<BR>"
             Mensagem = Mensagem & Space(1) & "<BR>"
             Mensagem = Mensagem & "O arquivo anexo está zipado, por favor descompacte o seu conteúdo em uma pasta para poder enviar os arquivos para o site.<BR>"
-            If Modulo.OpenFuncaoInternet.EnviarEmail(EmailContador, EmailCliente, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo & "", Mensagem, Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
+            If Modulo.OpenFuncaoInternet.EnviarEmail(EmailContador, EmailCliente, "smtp.mail.example", "Arquivo Cotepe Zipado", Arquivo, Mensagem, Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Usuario Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini"), Modulo.OpenFuncao.LeDadoArquivoIni("DARUMA", "Senha Smtp", "", "C:\Ms\Sellerionet\Sellerionet.ini")) = True Then
                 Modulo.OpenFuncao.MontaMsgBox("E-mail enviado com sucesso !", 1, "Envio de e-mail")
             Else
                 Modulo.OpenFuncao.MontaMsgBox("Problemas ao enviar e-mail !", 3, "Envio de e-mail")

@@ -92,9 +92,8 @@ Public Class FRM_Epson
                 Exit Function
             End If
 
-            ' Only a return of 6 goes on. Any other answer leaves before the printer port is
-            ' touched.
-            If OpenFuncao.MontaMsgBox("Atenção !!! Será gerado o arquivo COTEPE, não desligue a impressora sob hipótese alguma. Caso desligue a impressora durante este processo, a memória do equipamento pode ser danificada de forma IRREPARÁVEL, continuar ?", 5, "Epson") = 6 Then
+            ' Only Yes goes on. Any other answer leaves before the printer port is touched.
+            If OpenFuncao.MontaMsgBox("Atenção !!! Será gerado o arquivo COTEPE, não desligue a impressora sob hipótese alguma. Caso desligue a impressora durante este processo, a memória do equipamento pode ser danificada de forma IRREPARÁVEL, continuar ?", 5, "Epson") = vbYes Then
                 Timer1.Enabled = True
             Else
                 CotepArquivoEpson = False
@@ -269,9 +268,9 @@ Public Class FRM_Epson
             GridView1.Columns("Data").FilterInfo = _
             New DevExpress.XtraGrid.Columns.ColumnFilterInfo _
             (DevExpress.XtraGrid.Columns.ColumnFilterType.Custom, Nothing, _
-            "[Data] >= #" & CDate(txtDataInicio.Text).Month & "/" & CDate(txtDataInicio.Text).Day & "/" & CDate(CStr(CStr(txtDataInicio.Text))).Year & " 00:00:00.00000# AND [Data] <= #" & CDate(txtDataFim.Text).Month & "/" & CDate(txtDataFim.Text).Day & "/" & CDate(CStr(CStr(txtDataFim.Text))).Year & " 00:00:00.00000#", _
-            "(([Data]>='" & CStr(CStr(txtDataInicio.Text)) & _
-            "' AND [Data]<= '" & CStr(CStr(txtDataFim.Text)) & "'))")
+            "[Data] >= #" & CDate(txtDataInicio.Text).Month & "/" & CDate(txtDataInicio.Text).Day & "/" & CDate(txtDataInicio.Text).Year & " 00:00:00.00000# AND [Data] <= #" & CDate(txtDataFim.Text).Month & "/" & CDate(txtDataFim.Text).Day & "/" & CDate(txtDataFim.Text).Year & " 00:00:00.00000#", _
+            "(([Data]>='" & txtDataInicio.Text & _
+            "' AND [Data]<= '" & txtDataFim.Text & "'))")
 
             GridView1.OptionsView.ColumnAutoWidth = True
         Catch ex As Exception
@@ -314,7 +313,7 @@ Public Class FRM_Epson
             Dim iCt As Integer
             ' Day and month are not zero-padded. Day 5, month 3 gives Cotepe53 followed by the
             ' year.
-            Dim Arquivo As String = CaminhoArz & "\Cotepe" & CStr(Now.Day) & CStr(Now.Month) & CStr(Now.Year) & ".zip"
+            Dim Arquivo As String = CaminhoArz & "\Cotepe" & Now.Day & Now.Month & Now.Year & ".zip"
 
             ' Removes an earlier zip of the same name, so the archive holds only this run's ticked
             ' files.
@@ -391,8 +390,8 @@ Public Class FRM_Epson
                 End If
             End If
 
-            ' An answer of 7 ends without sending.
-            If OpenFuncao.MontaMsgBox("Confirma o envio dos arquivos da lista para o e-mail " & EmailContador & " ?", 4, "Epson") = 7 Then
+            ' No ends without sending.
+            If OpenFuncao.MontaMsgBox("Confirma o envio dos arquivos da lista para o e-mail " & EmailContador & " ?", 4, "Epson") = vbNo Then
                 EnviaArquivoEmail = False
                 Exit Function
             End If
