@@ -501,8 +501,8 @@ Module Modulo
     Public Function CotepTelaDaruma() As Boolean
         CotepTelaDaruma = False
         Try
-            Dim FRM_Daruma2 As New FRM_Daruma
-            FRM_Daruma2.ShowDialog()
+            Dim FRMDaruma As New FRM_Daruma
+            FRMDaruma.ShowDialog()
             CotepTelaDaruma = True
         Catch Err As Exception
             MsgBox(Err.Message)
@@ -529,10 +529,10 @@ Module Modulo
         AdicionaArquivoLista = False
 
         Try
-            Dim OpenItem3 As New ListViewItem(Arquivo)
+            Dim OpenItem As New ListViewItem(Arquivo)
 
-            OpenItem3.SubItems.Add(Data)
-            Controle.Items.Add(OpenItem3)
+            OpenItem.SubItems.Add(Data)
+            Controle.Items.Add(OpenItem)
             Controle.EnsureVisible(Controle.Items.Count - 1)
 
             AdicionaArquivoLista = True
@@ -757,10 +757,10 @@ Module Modulo
                     Controle.AddFile(Caminho & NomeArquivo, "")
                 Else
                     Dim diretorio As New DirectoryInfo(Caminho)
-                    Dim diretorio2() As FileInfo = diretorio.GetFiles("*.*")
+                    Dim arquivos() As FileInfo = diretorio.GetFiles("*.*")
                     Dim conta As Integer
-                    For conta = 0 To diretorio2.Length - 1
-                        Dim arquivo As FileInfo = diretorio2(conta)
+                    For conta = 0 To arquivos.Length - 1
+                        Dim arquivo As FileInfo = arquivos(conta)
                         Controle.AddFile(Caminho & arquivo.Name, "")
                     Next
                 End If
